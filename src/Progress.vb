@@ -42,7 +42,7 @@ Module Progress
         Progress_2_DownloadingFiles.WorkerSupportsCancellation = True
         ' Shows the download dialog, allows 5000 ms to connect, and overwrites a zip left from an
         ' earlier run.
-        My.Computer.Network.DownloadFile("https://downloads.example/DayZ_Private/zipball/master", Path_Temp & "DayZ_Private.zip", Nothing, Nothing, True, 5000, True)
+        My.Computer.Network.DownloadFile(My.Settings.Url_DayZ_Private, Path_Temp & "DayZ_Private.zip", Nothing, Nothing, True, 5000, True)
     End Sub
 #End Region
 #Region "3_UnblockingFiles"
@@ -64,11 +64,11 @@ Module Progress
     Public WithEvents Progress_4_ExtractingFiles As New System.ComponentModel.BackgroundWorker
     Private Sub Progress_4_ExtractingFiles_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles Progress_4_ExtractingFiles.DoWork
         Progress_4_ExtractingFiles.WorkerSupportsCancellation = True
-        ExtractZip(Path_Temp & "DayZ_Private.zip", Path_ArmA)
+        Functions.ExtractZip(Path_Temp & "DayZ_Private.zip", Path_ArmA)
         ' The archive is expected to unpack into one top-level folder whose name contains
         ' DayZ_Private. Its contents are copied up into Path_ArmA and that folder is then removed.
         ' If no folder matches, the (0) index throws.
-        CopyFolder(My.Computer.FileSystem.GetDirectories(Path_ArmA, FileIO.SearchOption.SearchTopLevelOnly, "*DayZ_Private*")(0), Path_ArmA, True, True)
+        Functions.CopyFolder(My.Computer.FileSystem.GetDirectories(Path_ArmA, FileIO.SearchOption.SearchTopLevelOnly, "*DayZ_Private*")(0), Path_ArmA, True, True)
         System.IO.Directory.Delete((My.Computer.FileSystem.GetDirectories(Path_ArmA, FileIO.SearchOption.SearchTopLevelOnly, "*DayZ_Private*")(0)), True)
     End Sub
 #End Region

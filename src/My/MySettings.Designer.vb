@@ -106,5 +106,30 @@ Namespace My
                 Return CType(Me("Path_Server"),String)
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://downloads.example/DayZ_Private/zipball/master")>  _
+        Public ReadOnly Property Url_DayZ_Private() As String
+            Get
+                Return CType(Me("Url_DayZ_Private"),String)
+            End Get
+        End Property
     End Class
+End Namespace
+
+Namespace My
+    
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+        
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.DayZ_Server_Setup.My.MySettings
+            Get
+                Return Global.DayZ_Server_Setup.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace

@@ -1,0 +1,50 @@
+Imports System.Threading
+Imports System.Windows.Forms
+Imports DayZ_Server_Setup
+Imports Xunit
+
+Public Class SetupTests
+    Private Shared Function Open_Setup() As Setup
+        ' RunWorkerCompleted comes back through the window's message loop, as in the program.
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim Window As New Setup
+        Window.Show()
+        Return Window
+    End Function
+
+    Private Shared Function Click_Until_Settled(ByVal Window As Setup, ByVal Button As Button) As String
+        Button.PerformClick()
+        Dim Deadline As Date = Now.AddMinutes(2)
+        Do While Not Window.Button_Install.Enabled AndAlso Now < Deadline
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop
+        Return Window.Label_Status.Text
+    End Function
+
+    <Fact>
+    Public Sub Install_With_No_Folder_Asks_For_It_And_Runs_Nothing()
+        Using Window As Setup = Open_Setup()
+            Window.Button_Install.PerformClick()
+            Assert.Equal("Please enter your ArmA 2 folder first.", Window.Label_Status.Text)
+            Assert.False(Progress_1_DirectoryCreation.IsBusy)
+            Assert.True(Window.Button_Update.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Install_Whose_Download_Fails_Stops_After_Step_2()
+        Global.DayZ_Server_Setup.My.MySettings.Default("Url_DayZ_Private") = "http://127.0.0.1:9/DayZ_Private.zip"
+        IO.File.Delete(Path_Controlcenter & "\Settings.xml")
+        Dim ArmA As String = IO.Path.Combine(IO.Path.GetTempPath(), "DayZ_Setup_" & Guid.NewGuid().ToString("N"))
+        Using Window As Setup = Open_Setup()
+            Window.TextBox_Path_ArmA.Text = ArmA
+            Dim Status As String = Click_Until_Settled(Window, Window.Button_Install)
+            Assert.StartsWith("Step 2 of 6 failed: ", Status)
+        End Using
+        Assert.True(IO.Directory.Exists(ArmA & "\xampp\mysql"))
+        Assert.True(IO.Directory.Exists(ArmA & "\config"))
+        Assert.False(IO.File.Exists(Path_Controlcenter & "\Settings.xml"))
+        IO.Directory.Delete(ArmA, True)
+    End Sub
+End Class
