@@ -1,5 +1,3 @@
-Imports System.Threading
-Imports System.Windows.Forms
 Imports DayZ_Server_Setup
 Imports Xunit
 
