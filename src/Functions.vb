@@ -63,7 +63,7 @@ bye:
         Dim files() As String = Directory.GetFiles(sSrcPath)
 
         For nIdx = 0 To files.Length - 1
-            sFileName = files(nIdx).Substring(files(nIdx).LastIndexOf("\") + 1)
+            sFileName = Path.GetFileName(files(nIdx))
             ' The overwrite flag is decided here; File.Copy below always overwrites.
             If bOverWrite Or Not File.Exists(sDestPath & Chr(92) & sFileName) Then
                 File.Copy(files(nIdx), sDestPath & Chr(92) & sFileName, True)
@@ -76,7 +76,7 @@ bye:
                 ' Skips the destination when it lies directly inside the source, so the copy does
                 ' not recurse into itself.
                 If sSubFolders(nIdx) <> sDestPath Then
-                    sFolderName = sSubFolders(nIdx).Substring(sSubFolders(nIdx).LastIndexOf("\") + 1)
+                    sFolderName = Path.GetFileName(sSubFolders(nIdx))
                     ' Always passes True, so subfolders are copied to full depth.
                     CopyFolder(sSubFolders(nIdx), sDestPath & Chr(92) & sFolderName, True, bOverWrite)
                 End If

@@ -1,6 +1,9 @@
 Imports DayZ_Server_Setup
 Imports Xunit
 
+' The setup's tests start processes, and under Mono GetProcessState throws for one that ends while it looks.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class FunctionsTests
     <Fact>
     Public Sub RegWrite_Then_RegRead_Gives_The_Value_Back_And_A_Missing_Value_Gives_Nothing()

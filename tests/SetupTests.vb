@@ -20,6 +20,13 @@ Public Class SetupTests
         Return Window.Label_Status.Text
     End Function
 
+    Private Shared Function Query(ByVal ArmA As String, ByVal Sql As String) As String
+        Dim Client As New Process
+        Client.StartInfo = New ProcessStartInfo(ArmA & "/xampp/mysql/bin/mysql.exe", "--user=root -N -e """ & Sql & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Client.Start()
+        Return Client.StandardOutput.ReadToEnd()
+    End Function
+
     <Fact>
     Public Sub Install_With_No_Folder_Asks_For_It_And_Runs_Nothing()
         Using Window As Setup = Open_Setup()
@@ -44,5 +51,29 @@ Public Class SetupTests
         Assert.True(IO.Directory.Exists(ArmA & "\config"))
         Assert.False(IO.File.Exists(Path_Controlcenter & "\Settings.xml"))
         IO.Directory.Delete(ArmA, True)
+    End Sub
+
+    <Fact>
+    Public Sub Install_Then_Update_End_Done_On_The_Stand_In_Host()
+        Global.DayZ_Server_Setup.My.MySettings.Default("Url_DayZ_Private") = Environment.GetEnvironmentVariable("DOWNLOAD")
+        Dim ArmA As String = Environment.GetEnvironmentVariable("DRIVE") & "/ArmA2"
+        Using Window As Setup = Open_Setup()
+            Window.TextBox_Path_ArmA.Text = ArmA
+            Assert.Equal("Done.", Click_Until_Settled(Window, Window.Button_Install))
+            Assert.True(IO.Directory.Exists(ArmA & "\xampp\htdocs"))
+            Assert.True(IO.File.Exists(ArmA & "\@DayZ_Blizzard\placeholder.txt"))
+            Assert.Empty(IO.Directory.GetDirectories(ArmA, "*DayZ_Private*"))
+            Assert.Equal(ArmA & "/xampp", IO.File.ReadAllText(ArmA & "\xampp\install\install.sys"))
+            Assert.Equal("survivor" & vbLf & "vehicle" & vbLf, Query(ArmA, "SHOW TABLES FROM dayz"))
+            Dim Settings As XElement = XElement.Load(Path_Controlcenter & "\Settings.xml")
+            Assert.Equal(ArmA, Settings.Element("Path_ArmA").Value)
+            Assert.Equal(Directory_Server, Settings.Element("Directory_Server").Value)
+            Assert.Equal(Password_DayZ, Settings.Element("Password_DayZ").Value)
+            Assert.Equal(Database_Name, Settings.Element("Database_Name").Value)
+            Assert.Equal(Database_Port, Settings.Element("Database_Port").Value)
+
+            Assert.Equal("Done.", Click_Until_Settled(Window, Window.Button_Update))
+            Assert.Contains("damage", Query(ArmA, "SHOW COLUMNS FROM dayz.vehicle"))
+        End Using
     End Sub
 End Class
