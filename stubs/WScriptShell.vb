@@ -28,13 +28,14 @@ Public Class WScriptShell
 
     Public Sub RegWrite(ByVal path As String, ByVal value As Object, Optional ByVal type As String = "REG_SZ")
         Dim Name As String = Nothing
+        Dim Key As String = Key_Of(path, Name)
         Select Case type
             Case "REG_DWORD"
-                Registry.SetValue(Key_Of(path, Name), Name, CInt(value), RegistryValueKind.DWord)
+                Registry.SetValue(Key, Name, CInt(value), RegistryValueKind.DWord)
             Case "REG_EXPAND_SZ"
-                Registry.SetValue(Key_Of(path, Name), Name, value, RegistryValueKind.ExpandString)
+                Registry.SetValue(Key, Name, value, RegistryValueKind.ExpandString)
             Case Else
-                Registry.SetValue(Key_Of(path, Name), Name, value, RegistryValueKind.String)
+                Registry.SetValue(Key, Name, value, RegistryValueKind.String)
         End Select
     End Sub
 End Class
