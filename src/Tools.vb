@@ -56,7 +56,7 @@ Errors:
             IO.Directory.CreateDirectory(sDestPath)
         End If
         For Each sFile As String In IO.Directory.GetFiles(sSrcPath)
-            sFileName = sFile.Substring(sFile.LastIndexOf("\") + 1)
+            sFileName = Path.GetFileName(sFile)
             ' When bOverWrite is False, files already in the destination are kept.
             If bOverWrite = True Or Not (IO.File.Exists(sDestPath & "\" & sFileName)) Then
                 IO.File.Copy(sFile, sDestPath & "\" & sFileName, True)
@@ -68,7 +68,7 @@ Errors:
                 ' Skipping the destination itself keeps a copy into a subfolder of the source from
                 ' copying into itself.
                 If sDir <> sDestPath Then
-                    sDirName = sDir.Substring(sDir.LastIndexOf("\") + 1)
+                    sDirName = Path.GetFileName(sDir)
                     CopyFolder(sDir, sDestPath & "\" & sDirName, True, bOverWrite)
                 End If
             Next
