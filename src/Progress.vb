@@ -104,9 +104,16 @@ Module Progress
         StartMySQL.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
         ' This process is not waited on, so the server keeps running after this worker finishes.
         StartMySQL.Start()
-        ' Waits a fixed 2000 ms so mysqld can start listening before the client connects; nothing
-        ' checks that the server is actually ready.
-        System.Threading.Thread.Sleep(2000)
+        ' Waits until mysqld listens on port 3306, for up to a minute, before the client connects.
+        For Second As Integer = 1 To 60
+            Try
+                Using Probe As New System.Net.Sockets.TcpClient("localhost", 3306)
+                End Using
+                Exit For
+            Catch ex As System.Net.Sockets.SocketException
+                System.Threading.Thread.Sleep(1000)
+            End Try
+        Next
         Dim DatabaseHelper As New Process
         ' A batch file is used because the "<" input redirection needs the command shell, which
         ' Process.Start does not provide. Append mode adds this line to any file left at this
@@ -130,7 +137,15 @@ Module Progress
         StartMySQL.StartInfo.FileName = Path_XAMPP & "\mysql\bin\mysqld.exe"        'Spawn MySQL Server
         StartMySQL.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
         StartMySQL.Start()
-        System.Threading.Thread.Sleep(2000)
+        For Second As Integer = 1 To 60
+            Try
+                Using Probe As New System.Net.Sockets.TcpClient("localhost", 3306)
+                End Using
+                Exit For
+            Catch ex As System.Net.Sockets.SocketException
+                System.Threading.Thread.Sleep(1000)
+            End Try
+        Next
         Dim DatabaseHelper As New Process
         Using DatabaseUpdate As New System.IO.StreamWriter(Path_Temp & "\updatedatabase.bat", True)
             DatabaseUpdate.WriteLine(ControlChars.Quote & Path_MySQL_Executable & ControlChars.Quote & " --host=localhost --user=root --password= --port=3306 < " & ControlChars.Quote & Path_MySQL_DatabaseUpdate & ControlChars.Quote)

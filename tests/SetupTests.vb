@@ -57,6 +57,7 @@ Public Class SetupTests
     Public Sub Install_Then_Update_End_Done_On_The_Stand_In_Host()
         Global.DayZ_Server_Setup.My.MySettings.Default("Url_DayZ_Private") = Environment.GetEnvironmentVariable("DOWNLOAD")
         Dim ArmA As String = Environment.GetEnvironmentVariable("DRIVE") & "/ArmA2"
+        Environment.SetEnvironmentVariable("STARTUP_DELAY", "3")
         Using Window As Setup = Open_Setup()
             Window.TextBox_Path_ArmA.Text = ArmA
             Assert.Equal("Done.", Click_Until_Settled(Window, Window.Button_Install))
