@@ -29,8 +29,10 @@ bye:
             request = WebRequest.Create(address)
             request.Method = "GET"
             response = request.GetResponse()
-            reader = New StreamReader(response.GetResponseStream())
-            Return reader.ReadToEnd()
+            Using response
+                reader = New StreamReader(response.GetResponseStream())
+                Return reader.ReadToEnd()
+            End Using
         Catch ex As Exception
             ' Any failure, including an HTTP error status, returns "Not available" instead of
             ' throwing.

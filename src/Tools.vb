@@ -29,11 +29,12 @@ Errors:
             'Set the method of submitting the request
             request.Method = "GET"
             'Get the response
-            Dim response As System.Net.WebResponse = request.GetResponse
-            'Create a reader for the response
-            Dim reader As New System.IO.StreamReader(response.GetResponseStream)
-            'Read the entire response returned by the server
-            Return reader.ReadToEnd
+            Using response As System.Net.WebResponse = request.GetResponse
+                'Create a reader for the response
+                Dim reader As New System.IO.StreamReader(response.GetResponseStream)
+                'Read the entire response returned by the server
+                Return reader.ReadToEnd
+            End Using
         Catch ex As Exception
             'An error : page does not exist                    
             Return "Not available"
