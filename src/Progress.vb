@@ -96,15 +96,10 @@ Module Progress
     End Sub
 #End Region
 #Region "6_DatabaseCreation"
-    Public WithEvents Progress_6_DatabaseCreation As New System.ComponentModel.BackgroundWorker
-    Private Sub Progress_6_DatabaseCreation_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles Progress_6_DatabaseCreation.DoWork
-        Progress_6_DatabaseCreation.WorkerSupportsCancellation = True
-        Dim StartMySQL As New Process
-        StartMySQL.StartInfo.FileName = Path_XAMPP & "\mysql\bin\mysqld.exe"        'Spawn MySQL Server
-        StartMySQL.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-        ' This process is not waited on, so the server keeps running after this worker finishes.
-        StartMySQL.Start()
-        ' Waits until mysqld listens on port 3306, for up to a minute, before the client connects.
+    ''' <summary>
+    ''' Waits until mysqld listens on port 3306, for up to a minute, before the client connects.
+    ''' </summary>
+    Private Sub WaitForMySQL()
         For Second As Integer = 1 To 60
             Try
                 Using Probe As New System.Net.Sockets.TcpClient("localhost", 3306)
@@ -114,6 +109,16 @@ Module Progress
                 System.Threading.Thread.Sleep(1000)
             End Try
         Next
+    End Sub
+    Public WithEvents Progress_6_DatabaseCreation As New System.ComponentModel.BackgroundWorker
+    Private Sub Progress_6_DatabaseCreation_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles Progress_6_DatabaseCreation.DoWork
+        Progress_6_DatabaseCreation.WorkerSupportsCancellation = True
+        Dim StartMySQL As New Process
+        StartMySQL.StartInfo.FileName = Path_XAMPP & "\mysql\bin\mysqld.exe"        'Spawn MySQL Server
+        StartMySQL.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
+        ' This process is not waited on, so the server keeps running after this worker finishes.
+        StartMySQL.Start()
+        WaitForMySQL()
         Dim DatabaseHelper As New Process
         ' A batch file is used because the "<" input redirection needs the command shell, which
         ' Process.Start does not provide. Append mode adds this line to any file left at this
@@ -137,15 +142,7 @@ Module Progress
         StartMySQL.StartInfo.FileName = Path_XAMPP & "\mysql\bin\mysqld.exe"        'Spawn MySQL Server
         StartMySQL.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
         StartMySQL.Start()
-        For Second As Integer = 1 To 60
-            Try
-                Using Probe As New System.Net.Sockets.TcpClient("localhost", 3306)
-                End Using
-                Exit For
-            Catch ex As System.Net.Sockets.SocketException
-                System.Threading.Thread.Sleep(1000)
-            End Try
-        Next
+        WaitForMySQL()
         Dim DatabaseHelper As New Process
         Using DatabaseUpdate As New System.IO.StreamWriter(Path_Temp & "\updatedatabase.bat", True)
             DatabaseUpdate.WriteLine(ControlChars.Quote & Path_MySQL_Executable & ControlChars.Quote & " --host=localhost --user=root --password= --port=3306 < " & ControlChars.Quote & Path_MySQL_DatabaseUpdate & ControlChars.Quote)
