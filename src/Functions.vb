@@ -24,9 +24,7 @@ bye:
             Dim request As WebRequest
             Dim response As WebResponse
             Dim reader As StreamReader
-            Dim address As String
-            address = page
-            request = WebRequest.Create(address)
+            request = WebRequest.Create(page)
             request.Method = "GET"
             response = request.GetResponse()
             Using response
