@@ -69,7 +69,7 @@ Module Progress
         ' DayZ_Private. Its contents are copied up into Path_ArmA and that folder is then removed.
         ' If no folder matches, the (0) index throws.
         Functions.CopyFolder(My.Computer.FileSystem.GetDirectories(Path_ArmA, FileIO.SearchOption.SearchTopLevelOnly, "*DayZ_Private*")(0), Path_ArmA, True, True)
-        System.IO.Directory.Delete((My.Computer.FileSystem.GetDirectories(Path_ArmA, FileIO.SearchOption.SearchTopLevelOnly, "*DayZ_Private*")(0)), True)
+        System.IO.Directory.Delete(My.Computer.FileSystem.GetDirectories(Path_ArmA, FileIO.SearchOption.SearchTopLevelOnly, "*DayZ_Private*")(0), True)
     End Sub
 #End Region
 #Region "5_ConfiguringXAMPP"
