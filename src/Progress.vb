@@ -97,12 +97,12 @@ Module Progress
 #End Region
 #Region "6_DatabaseCreation"
     ''' <summary>
-    ''' Waits until mysqld listens on port 3306, for up to a minute, before the client connects.
+    ''' Waits until mysqld listens on Database_Port, for up to a minute, before the client connects.
     ''' </summary>
     Private Sub WaitForMySQL()
         For Second As Integer = 1 To 60
             Try
-                Using Probe As New System.Net.Sockets.TcpClient("localhost", 3306)
+                Using Probe As New System.Net.Sockets.TcpClient("localhost", Database_Port)
                 End Using
                 Exit For
             Catch ex As System.Net.Sockets.SocketException
@@ -124,7 +124,7 @@ Module Progress
         ' Process.Start does not provide. Append mode adds this line to any file left at this
         ' path, so the delete below keeps it to one line.
         Using DatabaseCreator As New System.IO.StreamWriter(Path_Temp & "\installdatabase.bat", True)
-            DatabaseCreator.WriteLine(ControlChars.Quote & Path_MySQL_Executable & ControlChars.Quote & " --host=localhost --user=root --password= --port=3306 < " & ControlChars.Quote & Path_MySQL_DatabaseFull & ControlChars.Quote)
+            DatabaseCreator.WriteLine(ControlChars.Quote & Path_MySQL_Executable & ControlChars.Quote & " --host=localhost --user=root --password= --port=" & Database_Port & " < " & ControlChars.Quote & Path_MySQL_DatabaseFull & ControlChars.Quote)
         End Using
         DatabaseHelper.StartInfo.FileName = Path_Temp & "\installdatabase.bat"
         DatabaseHelper.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
@@ -145,7 +145,7 @@ Module Progress
         WaitForMySQL()
         Dim DatabaseHelper As New Process
         Using DatabaseUpdate As New System.IO.StreamWriter(Path_Temp & "\updatedatabase.bat", True)
-            DatabaseUpdate.WriteLine(ControlChars.Quote & Path_MySQL_Executable & ControlChars.Quote & " --host=localhost --user=root --password= --port=3306 < " & ControlChars.Quote & Path_MySQL_DatabaseUpdate & ControlChars.Quote)
+            DatabaseUpdate.WriteLine(ControlChars.Quote & Path_MySQL_Executable & ControlChars.Quote & " --host=localhost --user=root --password= --port=" & Database_Port & " < " & ControlChars.Quote & Path_MySQL_DatabaseUpdate & ControlChars.Quote)
         End Using
         DatabaseHelper.StartInfo.FileName = Path_Temp & "\updatedatabase.bat"
         DatabaseHelper.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
